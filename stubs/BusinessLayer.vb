@@ -345,27 +345,33 @@ Namespace VelmeNex.StrataFrame.Business
         End Sub
 
         ''' <summary>
-        ''' Replaces the rows with the result; a result column the table lacks is added to it.
+        ''' Replaces the rows with the result.
         ''' </summary>
         Private Sub Fill(ByVal Command As MySqlCommand)
-            Dim table As DataTable = CurrentDataTable
-            table.Rows.Clear()
+            CurrentDataTable.Rows.Clear()
+            Load(Command, CurrentDataTable)
+            _CurrentRowIndex = If(Count > 0, 0, -1)
+        End Sub
+
+        ''' <summary>
+        ''' Adds the rows of the result to the table; a result column the table lacks is added to it.
+        ''' </summary>
+        Private Shared Sub Load(ByVal Command As MySqlCommand, ByVal Table As DataTable)
             Using reader As MySqlDataReader = Command.ExecuteReader()
                 For i As Integer = 0 To reader.FieldCount - 1
-                    If Not table.Columns.Contains(reader.GetName(i)) Then
-                        table.Columns.Add(reader.GetName(i), reader.GetFieldType(i))
+                    If Not Table.Columns.Contains(reader.GetName(i)) Then
+                        Table.Columns.Add(reader.GetName(i), reader.GetFieldType(i))
                     End If
                 Next
                 While reader.Read()
-                    Dim row As DataRow = table.NewRow()
+                    Dim row As DataRow = Table.NewRow()
                     For i As Integer = 0 To reader.FieldCount - 1
                         row(reader.GetName(i)) = reader.GetValue(i)
                     Next
-                    table.Rows.Add(row)
+                    Table.Rows.Add(row)
                 End While
             End Using
-            table.AcceptChanges()
-            _CurrentRowIndex = If(Count > 0, 0, -1)
+            Table.AcceptChanges()
         End Sub
 
         Public Sub FillByPrimaryKey(ByVal PrimaryKey As Integer)
@@ -386,22 +392,9 @@ Namespace VelmeNex.StrataFrame.Business
 
         Public Function GetDataTable(ByVal CommandText As String) As DataTable
             Dim table As New DataTable()
-            Using connection As MySqlConnection = OpenConnection(), command As MySqlCommand = ToServerCommand(CommandText, connection),
-                  reader As MySqlDataReader = command.ExecuteReader()
-                For i As Integer = 0 To reader.FieldCount - 1
-                    If Not table.Columns.Contains(reader.GetName(i)) Then
-                        table.Columns.Add(reader.GetName(i), reader.GetFieldType(i))
-                    End If
-                Next
-                While reader.Read()
-                    Dim row As DataRow = table.NewRow()
-                    For i As Integer = 0 To reader.FieldCount - 1
-                        row(reader.GetName(i)) = reader.GetValue(i)
-                    Next
-                    table.Rows.Add(row)
-                End While
+            Using connection As MySqlConnection = OpenConnection(), command As MySqlCommand = ToServerCommand(CommandText, connection)
+                Load(command, table)
             End Using
-            table.AcceptChanges()
             Return table
         End Function
 
