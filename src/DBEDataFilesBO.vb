@@ -614,7 +614,12 @@ Public Class DBEDataFilesBO
 
 #Region "Private Routine"
 
+    Private Sub DBEDataFilesBO_BusinessRulesChecked(ByVal e As BusinessRulesCheckedEventArgs) Handles MyBase.BusinessRulesChecked
+        e.IgnoreRulesAndForceSave = _SkipRulesCheck
+    End Sub
+
     Private Sub DBEDataFilesBO_CheckRulesOnCurrentRow(ByVal e As VelmeNex.StrataFrame.Business.CheckRulesEventArgs) Handles MyBase.CheckRulesOnCurrentRow
+        If _SkipRulesCheck Then Exit Sub
         If (GetDataFilesCount(fil_name) > 0) Then
             If (fil_name.Contains("$DbName$")) Then
                 If (GetDataFilesCountInSameDB(fil_name) > 0) Then

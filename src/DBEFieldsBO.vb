@@ -1918,7 +1918,7 @@ Public Class DBEFieldsBO
         If intDBCount <= 0 Then
             ' Single quotes are doubled because the name goes inside a DataTable filter literal;
             ' otherwise a name holding a quote would break the filter expression.
-            intDTCount = Me.CurrentDataTable.Select("fld_name='" & Me.fld_name.Replace("'", "''") & "'").Length
+            intDTCount = Me.CurrentDataTable.Select("fld_tbl_pk=" & TablePK.ToString & " AND fld_name='" & Me.fld_name.Replace("'", "''") & "'").Length
             ' The current row always matches its own filter, so one is taken off. Example: three
             ' buffered rows named CustID give 3 - 1 = 2 and the rule breaks; a lone row gives 0.
             intDTCount -= 1

@@ -6,7 +6,7 @@ Imports VelmeNex.StrataFrame.Business
 Public Class ProfileTests
 
     <Fact>
-    Public Sub NewProfileIsSavedAndReadBack()
+    Public Sub NewProfileGetsDefaultsAndIsSavedAndReadBack()
         Dim profile As New DBEProfileBO
         profile.NewRow()
         Assert.Equal(1, profile.dbe_profileversion)
@@ -18,16 +18,53 @@ Public Class ProfileTests
         profile.dbe_desc = "Description"
         profile.dbe_packagelocation = IO.Path.GetTempPath()
         profile.dbe_packagename = "package"
-        Assert.True(profile.Save(), String.Join("; ", profile.BrokenRules.Select(Function(r) r.Message)))
-        Assert.True(profile.dbe_pk > 0)
+        SaveOrFail(profile)
 
         Dim all As New DBEProfileBO
         all.GetAll()
-        Assert.Contains(all.CurrentDataTable.Rows.Cast(Of DataRow)(), Function(r) CStr(r("dbe_title")) = title)
+        Assert.Contains(all.GetEnumerable(), Function(p) CType(p, DBEProfileBO).dbe_title = title)
     End Sub
 
-    Private Shared Function Unique(ByVal Prefix As String) As String
-        Return Prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
+    <Fact>
+    Public Sub SaveRefusesMissingFieldsDuplicateTitleLowVersionAndMissingFolder()
+        Dim blank As New DBEProfileBO
+        blank.NewRow()
+        Assert.False(blank.Save())
+        Assert.Equal({"dbe_title", "dbe_desc", "dbe_packagelocation", "dbe_packagename"}, blank.BrokenRules.Select(Function(r) r.FieldName).Take(4).ToArray())
+
+        Dim existing As DBEProfileBO = NewProfile()
+        Dim copy As New DBEProfileBO
+        copy.NewRow()
+        copy.dbe_title = existing.dbe_title
+        copy.dbe_desc = "Description"
+        copy.dbe_packagename = "package"
+        copy.dbe_packagelocation = IO.Path.Combine(IO.Path.GetTempPath(), Unique("missing"))
+        copy.dbe_profileversion = 0
+        Assert.False(copy.Save())
+        Assert.Equal({"A profile with this name already exists.", "The profile version must be greater than zero.", "The specified package output folder is invalid."}, Messages(copy))
+
+        ' Saving the stored row again does not count its own title.
+        existing.dbe_desc = "Changed"
+        SaveOrFail(existing)
+        Assert.Equal(0, existing.GetTitleCount())
+    End Sub
+
+    <Fact>
+    Public Sub CategoriesAreListedDistinctAndProfilesByCategoryThenTitle()
+        Dim category As String = Unique("Cat")
+        Dim second As DBEProfileBO = NewProfile(category)
+        Dim first As DBEProfileBO = NewProfile(category)
+        If String.CompareOrdinal(first.dbe_title, second.dbe_title) > 0 Then
+            Dim swap As DBEProfileBO = first : first = second : second = swap
+        End If
+
+        Dim profiles As New DBEProfileBO
+        profiles.FillAllByCategory()
+        Dim titles As List(Of String) = profiles.GetEnumerable().Cast(Of DBEProfileBO)().Where(Function(p) p.dbe_Category = category).Select(Function(p) p.dbe_title).ToList()
+        Assert.Equal({first.dbe_title, second.dbe_title}, titles)
+
+        profiles.FillWithDistinctCategories()
+        Assert.Single(profiles.CurrentDataTable.Select("dbe_Category = '" & category & "'"))
+    End Sub
 
 End Class

@@ -1,0 +1,62 @@
+Imports VelmeNex.StrataFrame.Business
+
+''' <summary>
+''' Saved rows that the tests build on, each with a name of its own.
+''' </summary>
+Friend Module Fixtures
+
+    Function Unique(ByVal Prefix As String) As String
+        Return Prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
+    End Function
+
+    Function Messages(ByVal BO As BusinessLayer) As String()
+        Return BO.BrokenRules.Select(Function(r) r.Message).ToArray()
+    End Function
+
+    Sub SaveOrFail(ByVal BO As BusinessLayer)
+        Assert.True(BO.Save(), String.Join("; ", Messages(BO)))
+    End Sub
+
+    Function NewProfile(Optional ByVal Category As String = "") As DBEProfileBO
+        Dim profile As New DBEProfileBO
+        profile.NewRow()
+        profile.dbe_title = Unique("Profile")
+        profile.dbe_Category = Category
+        profile.dbe_desc = "Description"
+        profile.dbe_packagelocation = IO.Path.GetTempPath()
+        profile.dbe_packagename = "package"
+        SaveOrFail(profile)
+        Return profile
+    End Function
+
+    Function NewDatabase(ByVal ProfilePK As Integer, Optional ByVal Name As String = Nothing) As DBEDatabasesBO
+        Dim database As New DBEDatabasesBO
+        database.NewRow()
+        database.db_dbe_pk = ProfilePK
+        database.db_name = If(Name, Unique("Db"))
+        SaveOrFail(database)
+        Return database
+    End Function
+
+    Function NewTable(ByVal DatabasePK As Integer, Optional ByVal Name As String = Nothing) As DBETablesBO
+        Dim fileGroups As New DBEFileGroupsBO
+        Dim table As New DBETablesBO
+        table.NewRow()
+        table.tbl_db_pk = DatabasePK
+        table.tbl_name = If(Name, Unique("Tbl"))
+        table.tbl_filegroup = fileGroups.GetDefaultFileGroup(DatabasePK)
+        SaveOrFail(table)
+        Return table
+    End Function
+
+    Function NewField(ByVal TablePK As Integer, ByVal Name As String, Optional ByVal Rank As Integer = 0) As DBEFieldsBO
+        Dim field As New DBEFieldsBO
+        field.NewRow()
+        field.fld_tbl_pk = TablePK
+        field.fld_name = Name
+        field.fld_rank = Rank
+        SaveOrFail(field)
+        Return field
+    End Function
+
+End Module
