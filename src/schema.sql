@@ -18,7 +18,7 @@ CREATE TABLE DBEAssemblies (
     as_PostDeployScript LONGTEXT NULL,
     as_createsps BOOLEAN NULL,
     as_spnametype INT NULL,
-    as_created DATETIME NULL,
+    as_created DATETIME(6) NULL,
     as_autosprocschema VARCHAR(100) NULL
 );
 
@@ -28,7 +28,7 @@ CREATE TABLE DBEDatabases (
     db_name VARCHAR(100) NULL,
     db_desc LONGTEXT NULL,
     db_enablebroker BOOLEAN NULL,
-    db_timestamp DATETIME NULL,
+    db_timestamp DATETIME(6) NULL,
     db_collation VARCHAR(128) NULL
 );
 
@@ -40,7 +40,7 @@ CREATE TABLE DBEDataFiles (
     fil_growthamt DECIMAL(18, 2) NULL,
     fil_maxfilesize DECIMAL(18, 2) NULL,
     fil_initialfilesize DECIMAL(18, 2) NULL,
-    fil_created DATETIME NULL
+    fil_created DATETIME(6) NULL
 );
 
 CREATE TABLE DBEDeploymentData (
@@ -60,7 +60,7 @@ CREATE TABLE DBEDeploymentData (
     dd_childlevels INT NULL,
     dd_mergetype INT NULL,
     dd_fld_IfExistsField INT NULL,
-    dd_created DATETIME NULL
+    dd_created DATETIME(6) NULL
 );
 
 CREATE TABLE DBEFields (
@@ -84,7 +84,7 @@ CREATE TABLE DBEFields (
     fld_rank INT NULL,
     fld_defaultvalue LONGTEXT NULL,
     fld_RowGuid BOOLEAN NULL,
-    fld_timestamp DATETIME NULL
+    fld_timestamp DATETIME(6) NULL
 );
 
 CREATE TABLE DBEFileGroups (
@@ -94,7 +94,7 @@ CREATE TABLE DBEFileGroups (
     fg_readonly BOOLEAN NULL,
     fg_IsFileStream BOOLEAN NULL,
     fg_default BOOLEAN NULL,
-    fg_created DATETIME NULL
+    fg_created DATETIME(6) NULL
 );
 
 CREATE TABLE DBEFunctions (
@@ -107,7 +107,7 @@ CREATE TABLE DBEFunctions (
     udf_PreCreate LONGTEXT NULL,
     udf_Procedure LONGTEXT NULL,
     udf_BindToSchema BOOLEAN NULL,
-    udf_CreatedAt DATETIME NULL
+    udf_CreatedAt DATETIME(6) NULL
 );
 
 CREATE TABLE DBEHistory (
@@ -118,7 +118,7 @@ CREATE TABLE DBEHistory (
     dbh_typepk INT NULL,
     dbh_typeparentpk INT NULL,
     dbh_oldname VARCHAR(100) NULL,
-    dbh_timestamp DATETIME NULL
+    dbh_timestamp DATETIME(6) NULL
 );
 
 CREATE TABLE DBEIndexes (
@@ -133,7 +133,7 @@ CREATE TABLE DBEIndexes (
     idx_ignoreduplicatekey BOOLEAN NULL,
     idx_fillfactor INT NULL,
     idx_padindex BOOLEAN NULL,
-    idx_timestamp DATETIME NULL
+    idx_timestamp DATETIME(6) NULL
 );
 
 CREATE TABLE DBEIndexFields (
@@ -141,7 +141,7 @@ CREATE TABLE DBEIndexFields (
     idf_idx_pk INT NULL,
     idf_fieldpk INT NULL,
     idf_direction INT NULL,
-    idf_timestamp DATETIME NULL
+    idf_timestamp DATETIME(6) NULL
 );
 
 CREATE TABLE DBEProcedures (
@@ -156,7 +156,7 @@ CREATE TABLE DBEProcedures (
     sp_procedure LONGTEXT NULL,
     sp_RequireVersion BOOLEAN NULL,
     sp_RequiredMajorVersion INT NULL,
-    sp_created DATETIME NULL
+    sp_created DATETIME(6) NULL
 );
 
 CREATE TABLE DBEProfile (
@@ -174,7 +174,7 @@ CREATE TABLE DBEProfile (
     dbe_PackageCompression INT NULL,
     dbe_omitdeptypes BOOLEAN NULL,
     dbe_allownulldefault BOOLEAN NULL,
-    dbe_timestamp DATETIME NULL
+    dbe_timestamp DATETIME(6) NULL
 );
 
 CREATE TABLE DBERelationships (
@@ -191,7 +191,7 @@ CREATE TABLE DBERelationships (
     rl_CascadeDeletes INT NULL,
     rl_enforcereplication BOOLEAN NULL,
     rl_checkexistingdata BOOLEAN NULL,
-    rl_timestamp DATETIME NULL
+    rl_timestamp DATETIME(6) NULL
 );
 
 CREATE TABLE DBEScripts (
@@ -202,7 +202,7 @@ CREATE TABLE DBEScripts (
     sc_Priority INT NULL,
     sc_Description VARCHAR(500) NULL,
     sc_Sql LONGTEXT NULL,
-    sc_CreatedAt DATETIME NULL,
+    sc_CreatedAt DATETIME(6) NULL,
     sc_Version INT NULL
 );
 
@@ -224,7 +224,7 @@ CREATE TABLE DBETables (
     tbl_filegroup INT NULL,
     tbl_AutoPkIndexGeneration BOOLEAN NULL,
     tbl_DefaultPrefix VARCHAR(20) NULL,
-    tbl_timestamp DATETIME NULL
+    tbl_timestamp DATETIME(6) NULL
 );
 
 CREATE TABLE DBETriggers (
@@ -234,7 +234,7 @@ CREATE TABLE DBETriggers (
     tr_Description LONGTEXT NULL,
     tr_PreCreate LONGTEXT NULL,
     tr_ProcedureCode LONGTEXT NULL,
-    tr_CreatedAt DATETIME NULL,
+    tr_CreatedAt DATETIME(6) NULL,
     tr_Version INT NULL
 );
 
@@ -248,7 +248,7 @@ CREATE TABLE DBEViewIndexes (
     vidx_indextype INT NULL,
     vidx_fillfactor INT NULL,
     vidx_padindex BOOLEAN NULL,
-    vidx_timestamp DATETIME NULL
+    vidx_timestamp DATETIME(6) NULL
 );
 
 CREATE TABLE DBEViewIndexFields (
@@ -256,7 +256,7 @@ CREATE TABLE DBEViewIndexFields (
     idf_vidx_pk INT NULL,
     idf_fieldname VARCHAR(255) NULL,
     idf_direction INT NULL,
-    idf_timestamp DATETIME NULL
+    idf_timestamp DATETIME(6) NULL
 );
 
 CREATE TABLE DBEViews (
@@ -268,13 +268,13 @@ CREATE TABLE DBEViews (
     vw_desc LONGTEXT NULL,
     vw_sqltext LONGTEXT NULL,
     vw_bindtoschema BOOLEAN NULL,
-    vw_created DATETIME NULL
+    vw_created DATETIME(6) NULL
 );
 
 DELIMITER //
 
 -- Saves a new row with row version 1; returns its key and version.
-CREATE PROCEDURE DBEScripts_Insert(p_sc_dbe_pk INT, p_sc_db_ToExecuteOn INT, p_sc_Type INT, p_sc_Priority INT, p_sc_Description VARCHAR(500), p_sc_Sql LONGTEXT, p_sc_CreatedAt DATETIME)
+CREATE PROCEDURE DBEScripts_Insert(p_sc_dbe_pk INT, p_sc_db_ToExecuteOn INT, p_sc_Type INT, p_sc_Priority INT, p_sc_Description VARCHAR(500), p_sc_Sql LONGTEXT, p_sc_CreatedAt DATETIME(6))
 BEGIN
     INSERT INTO DBEScripts (sc_dbe_pk, sc_db_ToExecuteOn, sc_Type, sc_Priority, sc_Description, sc_Sql, sc_CreatedAt, sc_Version) VALUES (p_sc_dbe_pk, p_sc_db_ToExecuteOn, p_sc_Type, p_sc_Priority, p_sc_Description, p_sc_Sql, p_sc_CreatedAt, 1);
     SELECT sc_pk, sc_Version FROM DBEScripts WHERE sc_pk = LAST_INSERT_ID();
@@ -282,7 +282,7 @@ END //
 
 -- Saves the row only if its version is still the one read, and returns the new version;
 -- returns no row when another save changed it first.
-CREATE PROCEDURE DBEScripts_Update(p_sc_pk INT, p_sc_dbe_pk INT, p_sc_db_ToExecuteOn INT, p_sc_Type INT, p_sc_Priority INT, p_sc_Description VARCHAR(500), p_sc_Sql LONGTEXT, p_sc_CreatedAt DATETIME, p_sc_Version INT)
+CREATE PROCEDURE DBEScripts_Update(p_sc_pk INT, p_sc_dbe_pk INT, p_sc_db_ToExecuteOn INT, p_sc_Type INT, p_sc_Priority INT, p_sc_Description VARCHAR(500), p_sc_Sql LONGTEXT, p_sc_CreatedAt DATETIME(6), p_sc_Version INT)
 BEGIN
     UPDATE DBEScripts SET sc_dbe_pk = p_sc_dbe_pk, sc_db_ToExecuteOn = p_sc_db_ToExecuteOn, sc_Type = p_sc_Type, sc_Priority = p_sc_Priority, sc_Description = p_sc_Description, sc_Sql = p_sc_Sql, sc_CreatedAt = p_sc_CreatedAt, sc_Version = sc_Version + 1 WHERE sc_pk = p_sc_pk AND sc_Version = p_sc_Version;
     IF ROW_COUNT() > 0 THEN
@@ -296,7 +296,7 @@ BEGIN
 END //
 
 -- Saves a new row with row version 1; returns its key and version.
-CREATE PROCEDURE DBETriggers_Insert(p_tr_tbl_pk INT, p_tr_Name VARCHAR(255), p_tr_Description LONGTEXT, p_tr_PreCreate LONGTEXT, p_tr_ProcedureCode LONGTEXT, p_tr_CreatedAt DATETIME)
+CREATE PROCEDURE DBETriggers_Insert(p_tr_tbl_pk INT, p_tr_Name VARCHAR(255), p_tr_Description LONGTEXT, p_tr_PreCreate LONGTEXT, p_tr_ProcedureCode LONGTEXT, p_tr_CreatedAt DATETIME(6))
 BEGIN
     INSERT INTO DBETriggers (tr_tbl_pk, tr_Name, tr_Description, tr_PreCreate, tr_ProcedureCode, tr_CreatedAt, tr_Version) VALUES (p_tr_tbl_pk, p_tr_Name, p_tr_Description, p_tr_PreCreate, p_tr_ProcedureCode, p_tr_CreatedAt, 1);
     SELECT tr_pk, tr_Version FROM DBETriggers WHERE tr_pk = LAST_INSERT_ID();
@@ -304,7 +304,7 @@ END //
 
 -- Saves the row only if its version is still the one read, and returns the new version;
 -- returns no row when another save changed it first.
-CREATE PROCEDURE DBETriggers_Update(p_tr_pk INT, p_tr_tbl_pk INT, p_tr_Name VARCHAR(255), p_tr_Description LONGTEXT, p_tr_PreCreate LONGTEXT, p_tr_ProcedureCode LONGTEXT, p_tr_CreatedAt DATETIME, p_tr_Version INT)
+CREATE PROCEDURE DBETriggers_Update(p_tr_pk INT, p_tr_tbl_pk INT, p_tr_Name VARCHAR(255), p_tr_Description LONGTEXT, p_tr_PreCreate LONGTEXT, p_tr_ProcedureCode LONGTEXT, p_tr_CreatedAt DATETIME(6), p_tr_Version INT)
 BEGIN
     UPDATE DBETriggers SET tr_tbl_pk = p_tr_tbl_pk, tr_Name = p_tr_Name, tr_Description = p_tr_Description, tr_PreCreate = p_tr_PreCreate, tr_ProcedureCode = p_tr_ProcedureCode, tr_CreatedAt = p_tr_CreatedAt, tr_Version = tr_Version + 1 WHERE tr_pk = p_tr_pk AND tr_Version = p_tr_Version;
     IF ROW_COUNT() > 0 THEN

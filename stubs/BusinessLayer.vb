@@ -282,23 +282,19 @@ Namespace VelmeNex.StrataFrame.Business
         End Function
 
         ''' <summary>
-        ''' Replaces the rows with those of the table, in its DefaultView order.
+        ''' Replaces the rows with those of the table, in its DefaultView order. CloneSchema also
+        ''' takes the table's columns; otherwise the object keeps its own columns.
         ''' </summary>
         Public Sub CopyDataFrom(ByVal Source As DataTable, ByVal CopyType As BusinessCloneDataType)
             If CopyType = BusinessCloneDataType.CloneSchema Then
                 _CurrentDataTable = Source.Clone()
             Else
                 CurrentDataTable.Rows.Clear()
-                For Each column As DataColumn In Source.Columns
-                    If Not CurrentDataTable.Columns.Contains(column.ColumnName) Then
-                        CurrentDataTable.Columns.Add(column.ColumnName, column.DataType)
-                    End If
-                Next
             End If
             For Each view As DataRowView In Source.DefaultView
                 Dim row As DataRow = CurrentDataTable.NewRow()
-                For Each column As DataColumn In Source.Columns
-                    row(column.ColumnName) = view(column.ColumnName)
+                For Each column As DataColumn In CurrentDataTable.Columns
+                    row(column) = view(column.ColumnName)
                 Next
                 CurrentDataTable.Rows.Add(row)
             Next
