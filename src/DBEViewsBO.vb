@@ -777,17 +777,17 @@ Public Class DBEViewsBO
             ' This character set has no space, so only a table name that runs straight up to
             ' the join keyword is captured. "FROM dbo.A a INNER JOIN" yields nothing for the
             ' FROM side, because the alias sits in between.
-            _Matches = Text.RegularExpressions.Regex.Matches(Me.vw_sqltext, "(?<=FROM[ \n\r\t]+)([A-Z0-9_\]\[,.\r\n\t]+)(?=[ \r\n\t](?:INNER|OUTER|LEFT|RIGHT|FULL))", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.Singleline)
+            _Matches = Text.RegularExpressions.Regex.Matches(Me.vw_sqltext, "(?<=FROM[ \n\r\t]+)([A-Z0-9_\]\[,.\r\n\t]+?)(?=[ \r\n\t]+(?:INNER|OUTER|LEFT|RIGHT|FULL))", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.Singleline)
             Me.AddMatchesToCollection(_Table, _Matches)
             ' Each joined table is read up to " ON". Example: "FROM dbo.A INNER JOIN dbo.B ON
             ' ..." yields "dbo.A" from the previous match and "dbo.B" from this one.
-            _Matches = Text.RegularExpressions.Regex.Matches(Me.vw_sqltext, "(?<=JOIN[ \n\r\t]+)([A-Z0-9_\]\[,.\r\n\t]+)(?=[ \r\n\t]ON)", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.Singleline)
+            _Matches = Text.RegularExpressions.Regex.Matches(Me.vw_sqltext, "(?<=JOIN[ \n\r\t]+)([A-Z0-9_\]\[,.\r\n\t]+?)(?=[ \r\n\t]+ON)", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.Singleline)
             Me.AddMatchesToCollection(_Table, _Matches)
         Else
             ' Here the set includes spaces, so a comma list is read whole. "FROM dbo.A, dbo.B
             ' WHERE" captures "dbo.A, dbo.B"; the split below gives "dbo.A" and " dbo.B" with
             ' its leading space kept.
-            _Matches = Text.RegularExpressions.Regex.Matches(Me.vw_sqltext, "(?<=FROM[ \n\r\t]+)([A-Z0-9_\]\[,. \r\n\t]+?)(?=[ \r\n\t](?:WHERE|HAVING|ORDER BY|GROUP BY))", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.Singleline)
+            _Matches = Text.RegularExpressions.Regex.Matches(Me.vw_sqltext, "(?<=FROM[ \n\r\t]+)([A-Z0-9_\]\[,. \r\n\t]+?)(?=[ \r\n\t]+(?:WHERE|HAVING|ORDER BY|GROUP BY))", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.Singleline)
             If _Matches.Count = 0 Then
                 ' This fallback covers a FROM list that runs to the end of the text with no
                 ' WHERE, HAVING, ORDER BY or GROUP BY after it. The \b keeps a word that
