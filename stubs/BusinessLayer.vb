@@ -244,14 +244,17 @@ Namespace VelmeNex.StrataFrame.Business
         End Function
 
         ''' <summary>
-        ''' Yields the object itself once for each row, with that row current.
+        ''' Yields the object itself once for each row, with that row current; afterwards the row
+        ''' that was current before is current again.
         ''' </summary>
         Public Iterator Function GetEnumerable() As IEnumerable(Of BusinessLayer)
+            Dim savedIndex As Integer = _CurrentRowIndex
             Dim index As Integer = 0
             While MoveAbsolute(index)
                 Yield Me
                 index += 1
             End While
+            MoveAbsolute(savedIndex)
         End Function
 
         ''' <summary>
