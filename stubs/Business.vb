@@ -154,16 +154,7 @@ Namespace VelmeNex.StrataFrame.Business
         Inherits CheckFieldSecurityEventArgsBase
 
         Public Sub New(ByVal Field As [Enum], ByVal CustomField As String, ByVal PermissionKey As String, ByVal Perm As PermissionInfo)
-            Me.Field = CType(CObj(Field), T)
-            Me.CustomField = CustomField
-            Me.PermissionKey = PermissionKey
-            Me.Permission = Perm
         End Sub
-
-        Public ReadOnly Property Field As T
-        Public ReadOnly Property CustomField As String
-        Public ReadOnly Property PermissionKey As String
-        Public ReadOnly Property Permission As PermissionInfo
     End Class
 
 End Namespace

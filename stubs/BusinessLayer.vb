@@ -216,13 +216,10 @@ Namespace VelmeNex.StrataFrame.Business
             End Get
         End Property
 
-        Public Property Item(ByVal FieldName As String) As Object
+        Public ReadOnly Property Item(ByVal FieldName As String) As Object
             Get
                 Return CurrentRow(FieldName)
             End Get
-            Set(ByVal Value As Object)
-                CurrentRow(FieldName) = Value
-            End Set
         End Property
 
         Public Function MoveFirst() As Boolean
@@ -285,19 +282,22 @@ Namespace VelmeNex.StrataFrame.Business
         End Function
 
         ''' <summary>
-        ''' Replaces the rows with those of the table, in its DefaultView order. CloneSchema also
-        ''' takes the table's columns; otherwise the object keeps its own columns.
+        ''' Replaces the rows with those of the table, in its DefaultView order. CloneSchema takes
+        ''' the table's columns; otherwise the object keeps its own and gains those it lacks.
         ''' </summary>
         Public Sub CopyDataFrom(ByVal Source As DataTable, ByVal CopyType As BusinessCloneDataType)
             If CopyType = BusinessCloneDataType.CloneSchema Then
                 _CurrentDataTable = Source.Clone()
             Else
                 CurrentDataTable.Rows.Clear()
+                For Each column As DataColumn In Source.Columns
+                    If Not CurrentDataTable.Columns.Contains(column.ColumnName) Then CurrentDataTable.Columns.Add(column.ColumnName, column.DataType)
+                Next
             End If
             For Each view As DataRowView In Source.DefaultView
                 Dim row As DataRow = CurrentDataTable.NewRow()
-                For Each column As DataColumn In CurrentDataTable.Columns
-                    row(column) = view(column.ColumnName)
+                For Each column As DataColumn In Source.Columns
+                    row(column.ColumnName) = view(column.ColumnName)
                 Next
                 CurrentDataTable.Rows.Add(row)
             Next
@@ -327,27 +327,21 @@ Namespace VelmeNex.StrataFrame.Business
             Return serverCommand
         End Function
 
-        Private Shared Function ToServerCommand(ByVal CommandText As String, ByVal Connection As MySqlConnection) As MySqlCommand
-            Return New MySqlCommand(CommandText, Connection)
-        End Function
-
         Public Sub FillDataTable(ByVal CommandText As String)
-            Using connection As MySqlConnection = OpenConnection(), command As MySqlCommand = ToServerCommand(CommandText, connection)
-                Fill(command)
-            End Using
+            FillDataTable(New MySqlCommand(CommandText))
         End Sub
 
         Public Sub FillDataTable(ByVal Command As DbCommand)
-            Using connection As MySqlConnection = OpenConnection(), command2 As MySqlCommand = ToServerCommand(Command, connection)
-                Fill(command2)
+            Using connection As MySqlConnection = OpenConnection(), serverCommand As MySqlCommand = ToServerCommand(Command, connection)
+                Fill(serverCommand)
             End Using
         End Sub
 
         ''' <summary>
-        ''' Replaces the rows with the result.
+        ''' Replaces the rows, and the columns besides those of CreateTableSchema, with the result.
         ''' </summary>
         Private Sub Fill(ByVal Command As MySqlCommand)
-            CurrentDataTable.Rows.Clear()
+            _CurrentDataTable = Nothing
             Load(Command, CurrentDataTable)
             _CurrentRowIndex = If(Count > 0, 0, -1)
         End Sub
@@ -391,7 +385,7 @@ Namespace VelmeNex.StrataFrame.Business
 
         Public Function GetDataTable(ByVal CommandText As String) As DataTable
             Dim table As New DataTable()
-            Using connection As MySqlConnection = OpenConnection(), command As MySqlCommand = ToServerCommand(CommandText, connection)
+            Using connection As MySqlConnection = OpenConnection(), command As New MySqlCommand(CommandText, connection)
                 Load(command, table)
             End Using
             Return table
@@ -401,35 +395,27 @@ Namespace VelmeNex.StrataFrame.Business
         ''' The first column of the first row, or Nothing when there is no row or it holds NULL.
         ''' </summary>
         Public Function ExecuteScalar(ByVal CommandText As String) As Object
-            Using connection As MySqlConnection = OpenConnection(), command As MySqlCommand = ToServerCommand(CommandText, connection)
-                Return Scalar(command)
-            End Using
+            Return ExecuteScalar(New MySqlCommand(CommandText))
         End Function
 
         Public Function ExecuteScalar(ByVal Command As DbCommand) As Object
-            Using connection As MySqlConnection = OpenConnection(), command2 As MySqlCommand = ToServerCommand(Command, connection)
-                Return Scalar(command2)
+            Using connection As MySqlConnection = OpenConnection(), serverCommand As MySqlCommand = ToServerCommand(Command, connection)
+                Dim value As Object = serverCommand.ExecuteScalar()
+                If value Is DBNull.Value Then Return Nothing
+                Return value
             End Using
-        End Function
-
-        Private Shared Function Scalar(ByVal Command As MySqlCommand) As Object
-            Dim value As Object = Command.ExecuteScalar()
-            If value Is DBNull.Value Then Return Nothing
-            Return value
         End Function
 
         ''' <summary>
         ''' Runs the statement and returns the number of rows it affected.
         ''' </summary>
         Public Function ExecuteNonQuery(ByVal CommandText As String) As Integer
-            Using connection As MySqlConnection = OpenConnection(), command As MySqlCommand = ToServerCommand(CommandText, connection)
-                Return command.ExecuteNonQuery()
-            End Using
+            Return ExecuteNonQuery(New MySqlCommand(CommandText))
         End Function
 
         Public Function ExecuteNonQuery(ByVal Command As DbCommand) As Integer
-            Using connection As MySqlConnection = OpenConnection(), command2 As MySqlCommand = ToServerCommand(Command, connection)
-                Return command2.ExecuteNonQuery()
+            Using connection As MySqlConnection = OpenConnection(), serverCommand As MySqlCommand = ToServerCommand(Command, connection)
+                Return serverCommand.ExecuteNonQuery()
             End Using
         End Function
 

@@ -43,6 +43,10 @@ Public Class DeploymentTests
         Assert.Throws(Of BusinessLayerException)(Function() stale.Save())
         scripts.FillAllByProfile(profile.dbe_pk)
         Assert.Equal("PRINT 2", scripts.sc_Sql)
+        scripts.CurrentRow.Delete()
+        SaveOrFail(scripts)
+        scripts.FillAllByProfile(profile.dbe_pk)
+        Assert.Equal({"Pre 2", "Post"}, scripts.GetEnumerable().Select(Function(s) CType(s, DBEScriptsBO).sc_Description).ToArray())
     End Sub
 
     ''' <summary>
@@ -64,15 +68,8 @@ Public Class DeploymentTests
         Dim noteLineId As DBEFieldsBO = NewField(notes.tbl_pk, "LineId", 2)
         NewField(notes.tbl_pk, "Text", 3)
         Dim relationships As New DBERelationshipsBO
-        For Each link In {({orders.tbl_pk, orderId.fld_pk, lines.tbl_pk, lineOrderId.fld_pk}), ({lines.tbl_pk, lineId.fld_pk, notes.tbl_pk, noteLineId.fld_pk})}
-            relationships.NewRow()
-            relationships.rl_tbl_pk = link(2)
-            relationships.rl_name = Unique("FK_")
-            relationships.rl_PrimaryKeyTable = link(0)
-            relationships.rl_PrimaryKeyField = link(1)
-            relationships.rl_ForeignKeyTable = link(2)
-            relationships.rl_ForeignKeyField = link(3)
-        Next
+        AddRelationship(relationships, "FK_Lines_Orders", orderId, lineOrderId)
+        AddRelationship(relationships, "FK_Notes_Lines", lineId, noteLineId)
         SaveOrFail(relationships)
 
         Dim package As New DBEDeploymentDataBO

@@ -59,4 +59,17 @@ Friend Module Fixtures
         Return field
     End Function
 
+    ''' <summary>
+    ''' Adds an unsaved relationship from the primary key field's table to the foreign key field's.
+    ''' </summary>
+    Sub AddRelationship(ByVal Relationships As DBERelationshipsBO, ByVal Name As String, ByVal PrimaryKeyField As DBEFieldsBO, ByVal ForeignKeyField As DBEFieldsBO)
+        Relationships.NewRow()
+        Relationships.rl_tbl_pk = ForeignKeyField.fld_tbl_pk
+        Relationships.rl_name = Name
+        Relationships.rl_PrimaryKeyTable = PrimaryKeyField.fld_tbl_pk
+        Relationships.rl_PrimaryKeyField = PrimaryKeyField.fld_pk
+        Relationships.rl_ForeignKeyTable = ForeignKeyField.fld_tbl_pk
+        Relationships.rl_ForeignKeyField = ForeignKeyField.fld_pk
+    End Sub
+
 End Module

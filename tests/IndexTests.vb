@@ -96,15 +96,9 @@ Public Class IndexTests
         Dim orderId As DBEFieldsBO = NewField(orders.tbl_pk, "OrderId")
         Dim lineOrderId As DBEFieldsBO = NewField(lines.tbl_pk, "OrderId")
         Dim relationship As New DBERelationshipsBO
-        relationship.NewRow()
+        AddRelationship(relationship, "FK_Lines_Orders", orderId, lineOrderId)
         Assert.True(relationship.rl_EnforceInsertsUpdates)
         Assert.Equal(1, relationship.rl_CascadeDeletes)
-        relationship.rl_tbl_pk = lines.tbl_pk
-        relationship.rl_name = "FK_Lines_Orders"
-        relationship.rl_PrimaryKeyTable = orders.tbl_pk
-        relationship.rl_PrimaryKeyField = orderId.fld_pk
-        relationship.rl_ForeignKeyTable = lines.tbl_pk
-        relationship.rl_ForeignKeyField = lineOrderId.fld_pk
         SaveOrFail(relationship)
 
         Dim relationships As New DBERelationshipsBO
@@ -130,22 +124,10 @@ Public Class IndexTests
         Dim orderId As DBEFieldsBO = NewField(orders.tbl_pk, "OrderId")
         Dim lineOrderId As DBEFieldsBO = NewField(lines.tbl_pk, "OrderId")
         Dim relationship As New DBERelationshipsBO
-        relationship.NewRow()
-        relationship.rl_tbl_pk = lines.tbl_pk
-        relationship.rl_name = "FK_Lines"
-        relationship.rl_PrimaryKeyTable = orders.tbl_pk
-        relationship.rl_PrimaryKeyField = orderId.fld_pk
-        relationship.rl_ForeignKeyTable = lines.tbl_pk
-        relationship.rl_ForeignKeyField = lineOrderId.fld_pk
+        AddRelationship(relationship, "FK_Lines", orderId, lineOrderId)
         SaveOrFail(relationship)
 
-        relationship.NewRow()
-        relationship.rl_tbl_pk = orders.tbl_pk
-        relationship.rl_name = "FK_Lines"
-        relationship.rl_PrimaryKeyTable = lines.tbl_pk
-        relationship.rl_PrimaryKeyField = lineOrderId.fld_pk
-        relationship.rl_ForeignKeyTable = orders.tbl_pk
-        relationship.rl_ForeignKeyField = orderId.fld_pk
+        AddRelationship(relationship, "FK_Lines", lineOrderId, orderId)
         Assert.False(relationship.Save())
         Assert.Equal({"Relationship with this name already exists in the database.", "Relationship between primary and foreign fields already exists.", "Relationship between primary and foreign fields already exists."}, Messages(relationship))
 
