@@ -1,5 +1,3 @@
-Imports VelmeNex.StrataFrame.Business
-
 ''' <summary>
 ''' Builds a small profile in the metadata database and prints what the business objects read
 ''' back: the PRIMARY file group and data file of a new database, a table's columns, a view's

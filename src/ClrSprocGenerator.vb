@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-
 ''' <summary>
 ''' Builds the stored procedures that bind the CLR stored procedures of registered assemblies.
 ''' </summary>
@@ -24,11 +21,11 @@ Public Class ClrSprocGenerator
     Public Shared Function GetClrSprocsFromAssemblies(ByVal Assemblies As DBEAssembliesBO) As Dictionary(Of String, ClrAssemblyEnumerator.AssemblyInfo)
         Dim result As New Dictionary(Of String, ClrAssemblyEnumerator.AssemblyInfo)
         For Each row As DBEAssembliesBO In Assemblies.GetEnumerable
-            Dim loaded As Assembly = Assembly.LoadFile(row.as_assemblypath)
+            Dim loaded As Reflection.Assembly = Reflection.Assembly.LoadFile(row.as_assemblypath)
             Dim assemblyName As String = loaded.GetName().Name
             Dim info As New ClrAssemblyEnumerator.AssemblyInfo
             For Each t As Type In loaded.GetTypes()
-                For Each method As MethodInfo In t.GetMethods(BindingFlags.Public Or BindingFlags.Static Or BindingFlags.DeclaredOnly)
+                For Each method As Reflection.MethodInfo In t.GetMethods(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.DeclaredOnly)
                     If method.GetCustomAttributesData().Any(Function(a) a.AttributeType.Name = "SqlProcedureAttribute") Then
                         ' AssemblyName, the only naming rule, joins the assembly's name to the method's.
                         Dim sprocName As String = assemblyName & "_" & method.Name
@@ -36,7 +33,7 @@ Public Class ClrSprocGenerator
                     End If
                 Next
             Next
-            result(Path.GetFileName(row.as_assemblypath)) = info
+            result(IO.Path.GetFileName(row.as_assemblypath)) = info
         Next
         Return result
     End Function
@@ -45,9 +42,9 @@ Public Class ClrSprocGenerator
     ''' The code that creates the procedure: its parameters with their SQL types, then the
     ''' external name of the method it binds.
     ''' </summary>
-    Private Shared Function GetSprocCode(ByVal Schema As String, ByVal SprocName As String, ByVal AssemblyName As String, ByVal ClassType As Type, ByVal Method As MethodInfo) As String
+    Private Shared Function GetSprocCode(ByVal Schema As String, ByVal SprocName As String, ByVal AssemblyName As String, ByVal ClassType As Type, ByVal Method As Reflection.MethodInfo) As String
         Dim parameters As New List(Of String)
-        For Each parameter As ParameterInfo In Method.GetParameters()
+        For Each parameter As Reflection.ParameterInfo In Method.GetParameters()
             Dim parameterType As Type = If(parameter.ParameterType.IsByRef, parameter.ParameterType.GetElementType(), parameter.ParameterType)
             parameters.Add("    @" & parameter.Name & " " & _SqlTypes(parameterType.Name) & If(parameter.ParameterType.IsByRef, " OUTPUT", ""))
         Next

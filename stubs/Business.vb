@@ -1,8 +1,5 @@
 ' Stand-in for the framework's companion types of BusinessLayer. It is not the framework
 ' itself: it holds only the members the business objects use.
-Imports System.ComponentModel
-Imports System.Data
-Imports VelmeNex.StrataFrame.Security
 
 Namespace VelmeNex.StrataFrame.Business
 

@@ -1,13 +1,6 @@
 ' Stand-in for the framework's BusinessLayer base class. It is not the framework itself: it
 ' holds only the members the business objects use, and hands all data work to MariaDB through
 ' MySqlConnector, with the connection string from the environment variable DBE_CONNECTION_STRING.
-Imports System.ComponentModel
-Imports System.Data
-Imports System.Data.Common
-Imports System.Runtime.Serialization
-Imports MySqlConnector
-Imports VelmeNex.StrataFrame.Data
-Imports VelmeNex.StrataFrame.Security
 
 Namespace VelmeNex.StrataFrame.Business
 

@@ -1,5 +1,3 @@
-Imports VelmeNex.StrataFrame.Business
-
 ''' <summary>
 ''' J2 to J4: databases, file groups and data files.
 ''' </summary>

@@ -1,6 +1,3 @@
-Imports VelmeNex.StrataFrame.Business
-Imports VelmeNex.StrataFrame.DBEngine.SQL
-
 ''' <summary>
 ''' J15 and J16: scripts and deployment data.
 ''' </summary>

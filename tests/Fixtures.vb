@@ -1,5 +1,3 @@
-Imports VelmeNex.StrataFrame.Business
-
 ''' <summary>
 ''' Saved rows that the tests build on, each with a name of its own.
 ''' </summary>

@@ -1,6 +1,3 @@
-Imports VelmeNex.StrataFrame.Business
-Imports VelmeNex.StrataFrame.DBEngine.SQL
-
 ''' <summary>
 ''' J17 and J18: history and the profile search.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports VelmeNex.StrataFrame.Business
-
 ''' <summary>
 ''' J7 and J8: indexes, index fields and relationships.
 ''' </summary>

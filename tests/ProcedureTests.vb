@@ -1,5 +1,3 @@
-Imports VelmeNex.StrataFrame.Business
-
 ''' <summary>
 ''' J9 and J10: procedures, with the generated ones, and functions.
 ''' </summary>

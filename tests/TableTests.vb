@@ -1,6 +1,3 @@
-Imports VelmeNex.StrataFrame.Business
-Imports VelmeNex.StrataFrame.Data
-
 ''' <summary>
 ''' J5 and J6: tables and fields.
 ''' </summary>

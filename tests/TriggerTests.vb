@@ -1,5 +1,3 @@
-Imports VelmeNex.StrataFrame.Business
-
 ''' <summary>
 ''' J13 and J14: triggers and CLR assemblies.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports VelmeNex.StrataFrame.Business
-
 ''' <summary>
 ''' J11 and J12: views, read from their SQL text, and view indexes.
 ''' </summary>
