@@ -65,7 +65,7 @@ Public Class ViewTests
         Dim view As New DBEViewsBO
         view.NewRow()
         view.vw_sqltext = "SELECT DISTINCT TOP 10 dbo.Orders.Id, dbo.Orders.Status FROM dbo.Orders"
-        Assert.Equal({"Id", "Status"}, view.GetFieldsInView().Select(Function(f) f.FieldName).ToArray())
+        Assert.Equal({"dbo.Orders|Id", "dbo.Orders|Status"}, view.GetFieldsInView().Select(Function(f) f.TableName & "|" & f.FieldName).ToArray())
         view.vw_sqltext = "SELECT dbo.Orders.* FROM dbo.Orders"
         Assert.Equal("All Fields", view.GetFieldsInView().Single().FieldName)
         Assert.False(view.IsValidForSchemaBinding())
