@@ -6,7 +6,8 @@
 set -euo pipefail
 here=$(cd "$(dirname "$0")" && pwd)
 data=$here/.mariadb
-sock=$data/mysqld.sock
+# A short socket path, since a unix socket path may not exceed about 100 characters.
+sock=/tmp/dbe-$(printf %s "$here" | md5sum | cut -c1-12).sock
 if [ ! -x /usr/sbin/mariadbd ]; then
   { apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mariadb-server; } >&2
 fi
