@@ -269,7 +269,6 @@ Namespace VelmeNex.StrataFrame.Business
             If DataType Is GetType(String) Then Return ""
             If DataType Is GetType(Boolean) Then Return False
             If DataType Is GetType(DateTime) Then Return DateTime.Now
-            If DataType Is GetType(Byte()) Then Return New Byte() {}
             If DataType.IsValueType Then Return Convert.ChangeType(0, DataType)
             Return DBNull.Value
         End Function
