@@ -70,4 +70,16 @@ Friend Module Fixtures
         Relationships.rl_ForeignKeyField = ForeignKeyField.fld_pk
     End Sub
 
+    Function NewProcedure(ByVal DatabasePK As Integer, ByVal Name As String, ByVal Category As String, Optional ByVal Priority As Integer = 10) As DBEProceduresBO
+        Dim procedure As New DBEProceduresBO
+        procedure.NewRow()
+        procedure.sp_db_pk = DatabasePK
+        procedure.sp_name = Name
+        procedure.sp_Category = Category
+        procedure.sp_priority = Priority
+        procedure.sp_procedure = "SELECT 1"
+        SaveOrFail(procedure)
+        Return procedure
+    End Function
+
 End Module

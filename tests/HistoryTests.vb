@@ -45,12 +45,7 @@ Public Class HistoryTests
     Public Sub SearchFindsProceduresFunctionsViewsAndScriptsAsTheFlagsAsk()
         Dim profilePK As Integer = NewProfile().dbe_pk
         Dim database As DBEDatabasesBO = NewDatabase(profilePK, "Sales")
-        Dim procedures As New DBEProceduresBO
-        procedures.NewRow()
-        procedures.sp_db_pk = database.db_pk
-        procedures.sp_name = "GetInvoices"
-        procedures.sp_procedure = "SELECT 1"
-        SaveOrFail(procedures)
+        NewProcedure(database.db_pk, "GetInvoices", "")
         Dim functions As New DBEFunctionsBO
         functions.NewRow()
         functions.udf_db_pk = database.db_pk
