@@ -15,25 +15,32 @@ Public Class ClrSprocGenerator
         {"String", "nvarchar(4000)"}, {"SqlString", "nvarchar(4000)"}, {"Byte[]", "varbinary(max)"}, {"SqlBinary", "varbinary(max)"}}
 
     ''' <summary>
-    ''' Loads the file of every assembly row and finds its CLR stored procedures: the public shared
+    ''' Reads the file of every assembly row and finds its CLR stored procedures: the public shared
     ''' methods that carry the SqlProcedure attribute. The result is keyed by the file's name.
     ''' </summary>
     Public Shared Function GetClrSprocsFromAssemblies(ByVal Assemblies As DBEAssembliesBO) As Dictionary(Of String, ClrAssemblyEnumerator.AssemblyInfo)
         Dim result As New Dictionary(Of String, ClrAssemblyEnumerator.AssemblyInfo)
         For Each row As DBEAssembliesBO In Assemblies.GetEnumerable
-            Dim loaded As Reflection.Assembly = Reflection.Assembly.LoadFile(row.as_assemblypath)
-            Dim assemblyName As String = loaded.GetName().Name
-            Dim info As New ClrAssemblyEnumerator.AssemblyInfo
-            For Each t As Type In loaded.GetTypes()
-                For Each method As Reflection.MethodInfo In t.GetMethods(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.DeclaredOnly)
-                    If method.GetCustomAttributesData().Any(Function(a) a.AttributeType.Name = "SqlProcedureAttribute") Then
-                        ' AssemblyName, the only naming rule, joins the assembly's name to the method's.
-                        Dim sprocName As String = assemblyName & "_" & method.Name
-                        info.Sprocs(sprocName) = GetSprocCode(row.as_autosprocschema, sprocName, assemblyName, t, method)
-                    End If
+            ' The file is read into a context of its own that is unloaded afterwards, so that no
+            ' assembly stays loaded in the process.
+            Dim context As New Runtime.Loader.AssemblyLoadContext(Nothing, True)
+            Try
+                Dim loaded As Reflection.Assembly = context.LoadFromAssemblyPath(row.as_assemblypath)
+                Dim assemblyName As String = loaded.GetName().Name
+                Dim info As New ClrAssemblyEnumerator.AssemblyInfo
+                For Each t As Type In loaded.GetTypes()
+                    For Each method As Reflection.MethodInfo In t.GetMethods(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.DeclaredOnly)
+                        If method.GetCustomAttributesData().Any(Function(a) a.AttributeType.Name = "SqlProcedureAttribute") Then
+                            ' AssemblyName, the only naming rule, joins the assembly's name to the method's.
+                            Dim sprocName As String = assemblyName & "_" & method.Name
+                            info.Sprocs(sprocName) = GetSprocCode(row.as_autosprocschema, sprocName, assemblyName, t, method)
+                        End If
+                    Next
                 Next
-            Next
-            result(IO.Path.GetFileName(row.as_assemblypath)) = info
+                result(IO.Path.GetFileName(row.as_assemblypath)) = info
+            Finally
+                context.Unload()
+            End Try
         Next
         Return result
     End Function

@@ -18,8 +18,9 @@ Partial Public Class DBEAssembliesBO
     Private Function IsAssemblyValid() As Boolean
         Dim blnValid As Boolean = True
         Try
-            ' Any exception from loading, whatever the cause, makes the path count as invalid.
-            Assembly.LoadFile(as_assemblypath)
+            ' Any exception from reading the assembly's name, whatever the cause, makes the path
+            ' count as invalid. Reading the name leaves the assembly unloaded.
+            AssemblyName.GetAssemblyName(as_assemblypath)
         Catch ex As Exception
             blnValid = False
         End Try

@@ -64,13 +64,17 @@ Public Class TriggerTests
         Assert.True(assemblies.as_createsps)
         Assert.Equal("dbo", assemblies.as_autosprocschema)
         assemblies.as_db_pk = database.db_pk
-        assemblies.as_assemblypath = GetType(TriggerTests).Assembly.Location
+        Dim assemblyPath As String = IO.Path.Combine(IO.Path.GetTempPath(), Unique("copy") & ".dll")
+        IO.File.Copy(GetType(TriggerTests).Assembly.Location, assemblyPath)
+        assemblies.as_assemblypath = assemblyPath
         SaveOrFail(assemblies)
+        ' Checking the file leaves it unloaded.
+        Assert.DoesNotContain(AppDomain.CurrentDomain.GetAssemblies(), Function(a) a.Location = assemblyPath)
 
         assemblies.GetAll(database.db_pk)
         Assert.Equal(1, assemblies.Count)
         assemblies.GetAllByProfilePK(profile.dbe_pk)
-        Assert.Equal(GetType(TriggerTests).Assembly.Location, assemblies.as_assemblypath)
+        Assert.Equal(assemblyPath, assemblies.as_assemblypath)
     End Sub
 
     <Fact>
