@@ -1014,7 +1014,7 @@ Public Property rl_timestamp() As Date
         Dim SearchCommand As New SqlClient.SqlCommand
         ' Counts a pair in either direction, so with PrimaryKeyField 5 and ForeignKeyField 9, an
         ' existing row holding (5, 9) or (9, 5) both count toward the total.
-        SearchCommand.CommandText = "Select Count(*) From DBERelationships WHERE (rl_pk != @rl_pk) AND (rl_primarykeyfield=@rl_primarykeyfield AND rl_foreignkeyfield=@rl_foreignkeyfield) OR (rl_primarykeyfield=@rl_foreignkeyfield AND rl_foreignkeyfield=@rl_primarykeyfield)"
+        SearchCommand.CommandText = "Select Count(*) From DBERelationships WHERE (rl_pk != @rl_pk) AND ((rl_primarykeyfield=@rl_primarykeyfield AND rl_foreignkeyfield=@rl_foreignkeyfield) OR (rl_primarykeyfield=@rl_foreignkeyfield AND rl_foreignkeyfield=@rl_primarykeyfield))"
         SearchCommand.Parameters.Add(New SqlClient.SqlParameter("@rl_pk", System.Data.SqlDbType.Int))
         SearchCommand.Parameters.Add(New SqlClient.SqlParameter("@rl_primarykeyfield", System.Data.SqlDbType.Int))
         SearchCommand.Parameters.Add(New SqlClient.SqlParameter("@rl_foreignkeyfield", System.Data.SqlDbType.Int))
