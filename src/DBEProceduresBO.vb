@@ -949,8 +949,8 @@ Public Class DBEProceduresBO
                 ' Add additional stored procedures for Inserts and Updates if applicable to each table
                 Dim _TablesTable As New DBETablesBO
                 ' When filtering by category no tables are loaded, so MoveFirst below finds no
-                ' rows and no table delete, insert or update procedures are added. Assembly
-                ' procedures are still added in that case.
+                ' rows and no table delete, insert or update procedures are added. Nor are
+                ' assemblies loaded, so no assembly procedures are added either.
                 If Not byCategory Then
                     _TablesTable.FillByParentPrimaryKey(DatabasePK)
                 End If
@@ -1010,7 +1010,9 @@ Public Class DBEProceduresBO
 
                 ' Add stored procedures for Table-Valued Functions
                 Dim _AssembliesTable As New DBEAssembliesBO
-                _AssembliesTable.FillByParentPrimaryKey(DatabasePK)
+                If Not byCategory Then
+                    _AssembliesTable.FillByParentPrimaryKey(DatabasePK)
+                End If
                 For Each _Assembly As DBEAssembliesBO In _AssembliesTable.GetEnumerable
                     ' A missing file only shows a message. The loop goes on and the generator
                     ' below is still called for every assembly, including the missing one.

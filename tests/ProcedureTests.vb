@@ -77,10 +77,10 @@ Public Class ProcedureTests
         Assert.Equal("CREATE PROCEDURE [dbo].[" & sprocName & "]" & vbCrLf & "    @OrderId int," & vbCrLf & "    @Reason nvarchar(4000)" & vbCrLf &
                      "AS EXTERNAL NAME [" & IO.Path.GetFileNameWithoutExtension(assemblyPath) & "].[" & GetType(OrderProcedures).FullName & "].[CloseOrder]", procedures.sp_procedure)
 
-        ' Listing by category loads no table procedures, only the assembly's.
+        ' Listing by category loads neither table nor assembly procedures.
         procedures = New DBEProceduresBO
         procedures.GetAll(database.db_pk, True, True, "Reports")
-        Assert.Equal({sprocName, "GetOrders"}, procedures.GetEnumerable().Select(Function(p) CType(p, DBEProceduresBO).sp_name).ToArray())
+        Assert.Equal({"GetOrders"}, procedures.GetEnumerable().Select(Function(p) CType(p, DBEProceduresBO).sp_name).ToArray())
     End Sub
 
     <Fact>
