@@ -1703,8 +1703,8 @@ Public Class DBEFieldsBO
     End Sub
 
     ''' <summary>
-    ''' A primary-key field may not be IMAGE, NTEXT or TEXT, nor a Binary, NVarChar or VarChar of
-    ''' size -1. fld_type holds the SqlDbType value as an integer, which is why it compares directly
+    ''' A primary-key field may not be IMAGE, NTEXT or TEXT, nor a Binary, VarBinary, NVarChar or
+    ''' VarChar of size -1. fld_type holds the SqlDbType value as an integer, which is why it compares directly
     ''' with the enum members.
     ''' </summary>
     Private Sub CheckPrimaryKeyDataType()
@@ -1718,6 +1718,7 @@ Public Class DBEFieldsBO
             End If
 
             If Me.fld_type = SqlDbType.Binary OrElse _
+                Me.fld_type = SqlDbType.VarBinary OrElse _
                 Me.fld_type = SqlDbType.NVarChar OrElse _
                 Me.fld_type = SqlDbType.VarChar Then
 
@@ -1807,7 +1808,9 @@ Public Class DBEFieldsBO
             ' The parses use the current culture, so decimal separators and date formats are read
             ' according to the machine's settings.
             Select Case DataType
-                Case SqlDbType.BigInt, SqlDbType.Int, SqlDbType.SmallInt, SqlDbType.TinyInt
+                Case SqlDbType.BigInt
+                    Dim tmp As Object = Long.Parse(DefaultValue)
+                Case SqlDbType.Int, SqlDbType.SmallInt, SqlDbType.TinyInt
                     ' The parsed result is discarded; only whether the parse throws matters.
                     Dim tmp As Object = Integer.Parse(DefaultValue)
                 Case SqlDbType.Bit
