@@ -560,16 +560,16 @@ Public Class DBEFileGroupsBO
     ''' </summary>
     Public Function GetAttachedTableNames(ByVal FileGroupPK As Integer) As String()
         Dim tableNames As New List(Of String)
-        Dim boTbl As New DBETablesBO
-        boTbl.FillDataTable("SELECT tbl_name FROM DBETables WHERE tbl_filegroup = " & FileGroupPK.ToString)
-        ' MoveFirst already stands on the first row, so the loop tests MoveNext only after each
-        ' name is added.
-        If boTbl.MoveFirst = True Then
-            Do
-                tableNames.Add(boTbl.tbl_name)
-            Loop While boTbl.MoveNext = True
-        End If
-        boTbl.Dispose()
+        Using boTbl As New DBETablesBO
+            boTbl.FillDataTable("SELECT tbl_name FROM DBETables WHERE tbl_filegroup = " & FileGroupPK.ToString)
+            ' MoveFirst already stands on the first row, so the loop tests MoveNext only after each
+            ' name is added.
+            If boTbl.MoveFirst = True Then
+                Do
+                    tableNames.Add(boTbl.tbl_name)
+                Loop While boTbl.MoveNext = True
+            End If
+        End Using
         Return tableNames.ToArray
     End Function
 
