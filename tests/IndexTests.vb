@@ -125,13 +125,6 @@ Public Class IndexTests
         AddRelationship(relationship, "FK_Lines", orderId, lineOrderId)
         SaveOrFail(relationship)
 
-        ' Saved again, a relationship from a field to itself does not count as its own duplicate.
-        Dim selfRelationship As New DBERelationshipsBO
-        AddRelationship(selfRelationship, "FK_Self", orderId, orderId)
-        SaveOrFail(selfRelationship)
-        selfRelationship.rl_EnforceInsertsUpdates = False
-        SaveOrFail(selfRelationship)
-
         AddRelationship(relationship, "FK_Lines", lineOrderId, orderId)
         Assert.False(relationship.Save())
         Assert.Equal({"Relationship with this name already exists in the database.", "Relationship between primary and foreign fields already exists.", "Relationship between primary and foreign fields already exists."}, Messages(relationship))

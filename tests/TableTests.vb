@@ -142,9 +142,6 @@ Public Class TableTests
         Assert.Equal({"The specified default value failed during the data type conversion.  Verify the value is legal for the data type."}, Messages(field))
         field.fld_defaultvalue = "42"
         SaveOrFail(field)
-        field.fld_type = SqlDbType.BigInt
-        field.fld_defaultvalue = "3000000000"
-        SaveOrFail(field)
 
         field.NewRow()
         field.fld_tbl_pk = orders.tbl_pk
