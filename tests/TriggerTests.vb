@@ -75,6 +75,7 @@ Public Class TriggerTests
         Assert.Equal(1, assemblies.Count)
         assemblies.GetAllByProfilePK(profile.dbe_pk)
         Assert.Equal(assemblyPath, assemblies.as_assemblypath)
+        IO.File.Delete(assemblyPath)
     End Sub
 
     <Fact>
