@@ -514,7 +514,7 @@ Public Class DBEDataFilesBO
         requiredField1.FieldName = "fil_name"
         requiredField1.FieldType = System.Data.SqlDbType.[Text]
         Me.RequiredFields.AddRange(New VelmeNex.StrataFrame.Business.RequiredField() {requiredField1})
-        Me.UpdateConcurrencyType = CType(0, VelmeNex.StrataFrame.Data.ConcurrencyTypeOptions)
+        Me.UpdateConcurrencyType = VelmeNex.StrataFrame.Data.ConcurrencyTypeOptions.None
 
     End Sub
 

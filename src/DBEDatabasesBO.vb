@@ -399,7 +399,7 @@ Public Class DBEDatabasesBO
     RequiredField1.FieldName = "db_name"
     RequiredField1.FieldType = System.Data.SqlDbType.Text
     Me.RequiredFields.AddRange(New VelmeNex.StrataFrame.Business.RequiredField() {RequiredField1})
-    Me.UpdateConcurrencyType = CType(0, VelmeNex.StrataFrame.Data.ConcurrencyTypeOptions)
+    Me.UpdateConcurrencyType = VelmeNex.StrataFrame.Data.ConcurrencyTypeOptions.None
   End Sub
 
 

@@ -106,7 +106,7 @@ Imports VelmeNex.StrataFrame.UI.Windows.Forms
         Me.RequiredFields.AddRange(New VelmeNex.StrataFrame.Business.RequiredField() {RequiredField1, RequiredField2})
 
         Me.RowVersionOrTimestampColumn = "tr_Version"
-        Me.UpdateConcurrencyType = CType(4, VelmeNex.StrataFrame.Data.ConcurrencyTypeOptions)
+        Me.UpdateConcurrencyType = VelmeNex.StrataFrame.Data.ConcurrencyTypeOptions.OptimisticRowVersion
         Me.UpdateUsingStoredProcedure = True
 
     End Sub
