@@ -510,7 +510,7 @@ Public Class DBEDataFilesBO
         parentBusinessObjectRelationship1.ForeignKeyField = New String() {"fil_fg_pk"}
         parentBusinessObjectRelationship1.ParentBusinessObjectType = "VelmeNex.StrataFrame.Business.DBEFileGroupsBO"
         parentBusinessObjectRelationship1.ParentPrimaryKeyField = New String() {"fg_pk"}
-        Me.ParentRelationship = CType(parentBusinessObjectRelationship1, VelmeNex.StrataFrame.Business.IBusinessParentRelationship)
+        Me.ParentRelationship = parentBusinessObjectRelationship1
         requiredField1.FieldName = "fil_name"
         requiredField1.FieldType = System.Data.SqlDbType.[Text]
         Me.RequiredFields.AddRange(New VelmeNex.StrataFrame.Business.RequiredField() {requiredField1})

@@ -242,7 +242,7 @@ Public Class DBEDatabasesBO
     Dim FoundCount As Integer = CInt(Me.ExecuteScalar(Cmd))
     ' CInt of a Boolean True is -1 in Visual Basic. A count of 3 becomes True and returns -1,
     ' while a count of 0 returns 0. Callers testing for 1 will never match.
-    Return CInt(CBool(FoundCount > 0))
+    Return CInt(FoundCount > 0)
   End Function
 
   Public Function GetDatabaseNameCount(ByVal ProfilePK As Integer, ByVal DatabaseName As String) As Integer

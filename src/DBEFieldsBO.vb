@@ -82,47 +82,47 @@ Public Class DBEFieldsBO
         Public Overrides Function GetValue(ByVal component As Object) As Object
             Select Case Field
                 Case DBEFieldsBOFieldNames.fld_pk
-                    Return (CType(component, DBEFieldsBO)).fld_pk
+                    Return CType(component, DBEFieldsBO).fld_pk
                 Case DBEFieldsBOFieldNames.fld_tbl_pk
-                    Return (CType(component, DBEFieldsBO)).fld_tbl_pk
+                    Return CType(component, DBEFieldsBO).fld_tbl_pk
                 Case DBEFieldsBOFieldNames.fld_name
-                    Return (CType(component, DBEFieldsBO)).fld_name
+                    Return CType(component, DBEFieldsBO).fld_name
                 Case DBEFieldsBOFieldNames.fld_desc
-                    Return (CType(component, DBEFieldsBO)).fld_desc
+                    Return CType(component, DBEFieldsBO).fld_desc
                 Case DBEFieldsBOFieldNames.fld_comment
-                    Return (CType(component, DBEFieldsBO)).fld_comment
+                    Return CType(component, DBEFieldsBO).fld_comment
                 Case DBEFieldsBOFieldNames.fld_type
-                    Return (CType(component, DBEFieldsBO)).fld_type
+                    Return CType(component, DBEFieldsBO).fld_type
                 Case DBEFieldsBOFieldNames.fld_size
-                    Return (CType(component, DBEFieldsBO)).fld_size
+                    Return CType(component, DBEFieldsBO).fld_size
                 Case DBEFieldsBOFieldNames.fld_precision
-                    Return (CType(component, DBEFieldsBO)).fld_precision
+                    Return CType(component, DBEFieldsBO).fld_precision
                 Case DBEFieldsBOFieldNames.fld_scale
-                    Return (CType(component, DBEFieldsBO)).fld_scale
+                    Return CType(component, DBEFieldsBO).fld_scale
                 Case DBEFieldsBOFieldNames.fld_identity
-                    Return (CType(component, DBEFieldsBO)).fld_identity
+                    Return CType(component, DBEFieldsBO).fld_identity
                 Case DBEFieldsBOFieldNames.fld_identityseed
-                    Return (CType(component, DBEFieldsBO)).fld_identityseed
+                    Return CType(component, DBEFieldsBO).fld_identityseed
                 Case DBEFieldsBOFieldNames.fld_identityincrement
-                    Return (CType(component, DBEFieldsBO)).fld_identityincrement
+                    Return CType(component, DBEFieldsBO).fld_identityincrement
                 Case DBEFieldsBOFieldNames.fld_primarykey
-                    Return (CType(component, DBEFieldsBO)).fld_primarykey
+                    Return CType(component, DBEFieldsBO).fld_primarykey
                 Case DBEFieldsBOFieldNames.fld_allownull
-                    Return (CType(component, DBEFieldsBO)).fld_allownull
+                    Return CType(component, DBEFieldsBO).fld_allownull
                 Case DBEFieldsBOFieldNames.fld_PrimaryKeyUpdatable
-                    Return (CType(component, DBEFieldsBO)).fld_PrimaryKeyUpdatable
+                    Return CType(component, DBEFieldsBO).fld_PrimaryKeyUpdatable
                 Case DBEFieldsBOFieldNames.fld_IsFileStream
-                    Return (CType(component, DBEFieldsBO)).fld_IsFileStream
+                    Return CType(component, DBEFieldsBO).fld_IsFileStream
                 Case DBEFieldsBOFieldNames.fld_IsFileStreamRowGuid
-                    Return (CType(component, DBEFieldsBO)).fld_IsFileStreamRowGuid
+                    Return CType(component, DBEFieldsBO).fld_IsFileStreamRowGuid
                 Case DBEFieldsBOFieldNames.fld_rank
-                    Return (CType(component, DBEFieldsBO)).fld_rank
+                    Return CType(component, DBEFieldsBO).fld_rank
                 Case DBEFieldsBOFieldNames.fld_defaultvalue
-                    Return (CType(component, DBEFieldsBO)).fld_defaultvalue
+                    Return CType(component, DBEFieldsBO).fld_defaultvalue
                 Case DBEFieldsBOFieldNames.fld_RowGuid
-                    Return (CType(component, DBEFieldsBO)).fld_RowGuid
+                    Return CType(component, DBEFieldsBO).fld_RowGuid
                 Case DBEFieldsBOFieldNames.fld_timestamp
-                    Return (CType(component, DBEFieldsBO)).fld_timestamp
+                    Return CType(component, DBEFieldsBO).fld_timestamp
                 Case Else
                     Throw New BusinessLayerException("Field not supported.")
             End Select

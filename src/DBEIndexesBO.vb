@@ -651,7 +651,7 @@ Public Class DBEIndexesBO
 
         'Just in case they already have a primary index out there, let's delete it so we can
         'save a new one.
-        RecordCount = ExecuteNonQuery("DELETE FROM DBEIndexes WHERE idx_tbl_pk=" & TablePK.ToString & " AND idx_type=" & (0).ToString)
+        RecordCount = ExecuteNonQuery("DELETE FROM DBEIndexes WHERE idx_tbl_pk=" & TablePK.ToString & " AND idx_type=0")
         Return RecordCount > 0
 
     End Function

@@ -1268,7 +1268,7 @@ Public Class DBETablesBO
            ' -1. Otherwise the current row's own key is left out, so a saved record does not
            ' count itself as a duplicate of its own schema.name.
            If Count = 0 Then 'This occurs when the record we are creating this for does not exist
-               tablepk = CInt(-1)
+               tablepk = -1
            Else  'This occurs when this record already exists, so we don't count it
                ' This reads the current row, so the method assumes the row being checked is the
                ' current one. That holds when it is called from CheckRulesOnCurrentRow.

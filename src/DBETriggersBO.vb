@@ -98,7 +98,7 @@ Partial Class DBETriggersBO
         ' VarChar matches the AnsiString type declared for tr_Name.
         cmd.Parameters.AddWithValue("@TriggerName", tr_Name).SqlDbType = SqlDbType.VarChar
         cmd.Parameters.AddWithValue("@tablePk", tr_tbl_pk).SqlDbType = SqlDbType.Int
-        Return CType(ExecuteScalar(CType(cmd, System.Data.Common.DbCommand)), Integer) = 0
+        Return CType(ExecuteScalar(cmd), Integer) = 0
     End Function
 
 #End Region
