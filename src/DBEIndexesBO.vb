@@ -647,12 +647,9 @@ Public Class DBEIndexesBO
 #Region " Business Methods "
 
     Public Function DeletePrimaryKeyIndex(ByVal TablePK As Integer) As Boolean
-        Dim RecordCount As Integer
-
         'Just in case they already have a primary index out there, let's delete it so we can
         'save a new one.
-        RecordCount = ExecuteNonQuery("DELETE FROM DBEIndexes WHERE idx_tbl_pk=" & TablePK.ToString & " AND idx_type=0")
-        Return RecordCount > 0
+        Return ExecuteNonQuery("DELETE FROM DBEIndexes WHERE idx_tbl_pk=" & TablePK.ToString & " AND idx_type=0") > 0
 
     End Function
 
@@ -686,7 +683,6 @@ Public Class DBEIndexesBO
 
     Public Function GetClusteredCount(ByVal IndexPrimaryKey As Integer, ByVal TablePK As Integer) As Integer
         Dim Cmd As New SqlCommand()
-        Dim RecCount As Integer
 
         Cmd.CommandText = "Select Count(*) From DBEIndexes WHERE (idx_clustered=1) AND (idx_pk != @idx_pk) AND (idx_tbl_pk=@idx_tbl_pk)"
         Cmd.Parameters.Add(New SqlParameter("@idx_pk", SqlDbType.Int))
@@ -695,8 +691,7 @@ Public Class DBEIndexesBO
         ' row.
         Cmd.Parameters("@idx_pk").Value = IndexPrimaryKey
         Cmd.Parameters("@idx_tbl_pk").Value = TablePK
-        RecCount = ExecuteScalar(Cmd)
-        Return RecCount
+        Return ExecuteScalar(Cmd)
 
     End Function
 

@@ -934,9 +934,8 @@ Public Class DBEProceduresBO
         Public Sub GetAll(ByVal DatabasePK As Integer, ByVal IncludeTableInsertAndUpdateProcedures As Boolean, ByVal byCategory As Boolean, ByVal categoryName As String)
 
             '' Copy the current table
-            Dim _ProceduresTable As New DataTable("DBEProcedures")
             ' no matter what, we want table structure of Procedure BO
-            _ProceduresTable = Me.CurrentDataTable.Clone
+            Dim _ProceduresTable As DataTable = Me.CurrentDataTable.Clone
             ' The column exists only in this merged copy, never in DBEProcedures, so it is the one
             ' way to tell generated rows from stored ones. Clone copies the columns of the current
             ' table but none of its rows, so after an earlier merged list it already holds the column.
