@@ -399,9 +399,9 @@ Public Class DBEDataFilesBO
     Private Shared _PropertyDescriptors As New PropertyDescriptorDictionary(13)
     Protected Overrides ReadOnly Property AreCustomDescriptorsEvaluated() As Boolean
         Get
-            Dim Selector As Boolean = _AreCustomDescriptorsEvaluated
+            Dim Evaluated As Boolean = _AreCustomDescriptorsEvaluated
             _AreCustomDescriptorsEvaluated = True
-            Return Selector
+            Return Evaluated
         End Get
     End Property
 

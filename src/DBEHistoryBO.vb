@@ -132,17 +132,17 @@ Public Class DBEHistoryBO
     Protected Overrides Function CreateTableSchema() As DataColumn()
         ' In VB, 7 is the upper bound, so this array holds 8 columns. Their order and types must
         ' match AllFieldNames and the field enum.
-        Dim dtbl(7) As DataColumn
+        Dim _columns(7) As DataColumn
 
-        dtbl(0) = New DataColumn("dbh_pk", GetType(Integer))
-        dtbl(1) = New DataColumn("dbh_dbe_pk", GetType(Integer))
-        dtbl(2) = New DataColumn("dbh_historytype", GetType(Integer))
-        dtbl(3) = New DataColumn("dbh_type", GetType(Integer))
-        dtbl(4) = New DataColumn("dbh_typepk", GetType(Integer))
-        dtbl(5) = New DataColumn("dbh_typeparentpk", GetType(Integer))
-        dtbl(6) = New DataColumn("dbh_oldname", GetType(String))
-        dtbl(7) = New DataColumn("dbh_timestamp", GetType(Date))
-        Return dtbl
+        _columns(0) = New DataColumn("dbh_pk", GetType(Integer))
+        _columns(1) = New DataColumn("dbh_dbe_pk", GetType(Integer))
+        _columns(2) = New DataColumn("dbh_historytype", GetType(Integer))
+        _columns(3) = New DataColumn("dbh_type", GetType(Integer))
+        _columns(4) = New DataColumn("dbh_typepk", GetType(Integer))
+        _columns(5) = New DataColumn("dbh_typeparentpk", GetType(Integer))
+        _columns(6) = New DataColumn("dbh_oldname", GetType(String))
+        _columns(7) = New DataColumn("dbh_timestamp", GetType(Date))
+        Return _columns
     End Function
 #End Region
 

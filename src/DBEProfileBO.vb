@@ -788,11 +788,11 @@ Public Class DBEProfileBO
             ' anywhere in the process returns False and every later read returns True, so the
             ' framework sees the descriptors as unevaluated exactly once. Reading this property
             ' from a debugger watch or from extra code uses up that single False.
-            Dim literalResult As Boolean = _AreCustomDescriptorsEvaluated
+            Dim Evaluated As Boolean = _AreCustomDescriptorsEvaluated
 
             _AreCustomDescriptorsEvaluated = True
 
-            Return literalResult
+            Return Evaluated
         End Get
     End Property
 

@@ -1223,17 +1223,17 @@ Public Class DBETablesBO
 	End Function
 
 	Public Function GetTablePK(ByVal DatabasePK As Integer, ByVal TableName As String) As Integer
-		Dim Table As New SqlClient.SqlCommand
+		Dim Cmd As New SqlClient.SqlCommand
 		' The schema is not filtered here. If one name exists under several schemas, the first
 		' row returned supplies the key.
-		Table.CommandText = "SELECT tbl_pk FROM DBETables WHERE tbl_db_pk = @tbl_db_pk AND tbl_name = @tbl_name"
-		Table.Parameters.Add("@tbl_db_pk", SqlDbType.Int)
-		Table.Parameters.Add("@tbl_name", SqlDbType.VarChar)
-		Table.Parameters("@tbl_db_pk").Value = DatabasePK
-		Table.Parameters("@tbl_name").Value = TableName
+		Cmd.CommandText = "SELECT tbl_pk FROM DBETables WHERE tbl_db_pk = @tbl_db_pk AND tbl_name = @tbl_name"
+		Cmd.Parameters.Add("@tbl_db_pk", SqlDbType.Int)
+		Cmd.Parameters.Add("@tbl_name", SqlDbType.VarChar)
+		Cmd.Parameters("@tbl_db_pk").Value = DatabasePK
+		Cmd.Parameters("@tbl_name").Value = TableName
 		' When no row matches, ExecuteScalar gives Nothing, and CInt(Nothing) is 0. Callers
 		' therefore see 0 rather than an exception.
-		Return CInt(Me.ExecuteScalar(Table))
+		Return CInt(Me.ExecuteScalar(Cmd))
 	End Function
 
        ''' <summary>
@@ -1261,7 +1261,7 @@ Public Class DBETablesBO
        'This is used to check that no two tables can have the same schema.name within a single database
        Public Function GetTableNameCount(ByVal DatabasePK As Integer, ByVal TableName As String, SchemaName As String) As Integer
 
-           Dim Table As New SqlClient.SqlCommand
+           Dim Cmd As New SqlClient.SqlCommand
            Dim tablepk As Integer
 
            ' A BO with no rows passes -1, so the count leaves out only a stored row whose key is
@@ -1277,20 +1277,20 @@ Public Class DBETablesBO
 
            ' Name, schema and database must all match for a row to count. The same name under
            ' another schema, or in another database, is not a duplicate.
-           Table.CommandText = "SELECT Count(*) FROM DBETables WHERE tbl_pk != @tbl_pk"
-           Table.CommandText &= " AND tbl_name=@tbl_name AND tbl_schema = @tbl_schema AND tbl_db_pk=@tbl_db_pk"
-           Table.Parameters.Add(New SqlClient.SqlParameter("@tbl_pk", SqlDbType.Int))
-           Table.Parameters.Add(New SqlClient.SqlParameter("@tbl_db_pk", SqlDbType.Int))
-           Table.Parameters.Add(New SqlClient.SqlParameter("@tbl_name", SqlDbType.VarChar))
+           Cmd.CommandText = "SELECT Count(*) FROM DBETables WHERE tbl_pk != @tbl_pk"
+           Cmd.CommandText &= " AND tbl_name=@tbl_name AND tbl_schema = @tbl_schema AND tbl_db_pk=@tbl_db_pk"
+           Cmd.Parameters.Add(New SqlClient.SqlParameter("@tbl_pk", SqlDbType.Int))
+           Cmd.Parameters.Add(New SqlClient.SqlParameter("@tbl_db_pk", SqlDbType.Int))
+           Cmd.Parameters.Add(New SqlClient.SqlParameter("@tbl_name", SqlDbType.VarChar))
            ' AddWithValue would infer the parameter type from the string, so the type is then
            ' forced to VarChar to match the other text parameters.
-           Table.Parameters.AddWithValue("@tbl_schema", SchemaName).SqlDbType = SqlDbType.VarChar
+           Cmd.Parameters.AddWithValue("@tbl_schema", SchemaName).SqlDbType = SqlDbType.VarChar
 
-           Table.Parameters("@tbl_pk").Value = tablepk
-           Table.Parameters("@tbl_db_pk").Value = DatabasePK
-           Table.Parameters("@tbl_name").Value = TableName
+           Cmd.Parameters("@tbl_pk").Value = tablepk
+           Cmd.Parameters("@tbl_db_pk").Value = DatabasePK
+           Cmd.Parameters("@tbl_name").Value = TableName
 
-           Return CType(Me.ExecuteScalar(Table), Integer)
+           Return CType(Me.ExecuteScalar(Cmd), Integer)
 
        End Function
 
@@ -1305,22 +1305,22 @@ Public Class DBETablesBO
            ' With no dot in the name, the schema is taken as "dbo". "sales.Orders" gives schema
            ' "sales" and name "Orders". With more than one dot, only the first two parts are
            ' used.
-           Dim Table As New SqlClient.SqlCommand(), schema As String = "dbo", tableN As String = TableName
+           Dim Cmd As New SqlClient.SqlCommand(), schema As String = "dbo", tableN As String = TableName
            If TableName.Contains(".") Then
                Dim parts() As String = TableName.Split(New String() {"."}, StringSplitOptions.None)
                schema = parts(0)
                tableN = parts(1)
            End If
-           Table.CommandText = "SELECT Count(*) FROM DBETables WHERE "
-           Table.CommandText &= "tbl_schema=@schema AND tbl_name=@tbl_name AND tbl_db_pk=@tbl_db_pk"
-           Table.Parameters.Add(New SqlClient.SqlParameter("@tbl_db_pk", SqlDbType.Int))
-           Table.Parameters.Add(New SqlClient.SqlParameter("@schema", SqlDbType.VarChar)).Value = schema
-           Table.Parameters.Add(New SqlClient.SqlParameter("@tbl_name", SqlDbType.VarChar))
-           Table.Parameters("@tbl_db_pk").Value = DatabasePK
-           Table.Parameters("@tbl_name").Value = tableN
+           Cmd.CommandText = "SELECT Count(*) FROM DBETables WHERE "
+           Cmd.CommandText &= "tbl_schema=@schema AND tbl_name=@tbl_name AND tbl_db_pk=@tbl_db_pk"
+           Cmd.Parameters.Add(New SqlClient.SqlParameter("@tbl_db_pk", SqlDbType.Int))
+           Cmd.Parameters.Add(New SqlClient.SqlParameter("@schema", SqlDbType.VarChar)).Value = schema
+           Cmd.Parameters.Add(New SqlClient.SqlParameter("@tbl_name", SqlDbType.VarChar))
+           Cmd.Parameters("@tbl_db_pk").Value = DatabasePK
+           Cmd.Parameters("@tbl_name").Value = tableN
            ' True when Count(*) is one or more. Unlike GetTableNameCount, no key is left out, so
            ' an existing record finds itself.
-           Return (Me.ExecuteScalar(Table) > 0)
+           Return (Me.ExecuteScalar(Cmd) > 0)
 
 	End Function
 

@@ -938,7 +938,7 @@ Public Class DBEViewsBO
     ''' <returns>List of Table And Column Names</returns>
     Public Function GetFieldsInView() As List(Of ViewFieldDefinition)
         Dim _csvString As String
-        Dim _csv As Collections.Specialized.StringCollection
+        Dim _Tables As Collections.Specialized.StringCollection
         Dim _mCaptures As Text.RegularExpressions.CaptureCollection
         Dim _mCap As Text.RegularExpressions.Capture
         Dim _mCol As Text.RegularExpressions.MatchCollection
@@ -948,7 +948,7 @@ Public Class DBEViewsBO
 
         ' Tables are read first so that a field with no table can be given one when the view
         ' uses exactly one table.
-        _csv = GetTablesInView()
+        _Tables = GetTablesInView()
 
         'Bug 587
         'Changes made to allow the distinct operator to be used in the view when selecting fields.
@@ -965,8 +965,8 @@ Public Class DBEViewsBO
                     ' A field is only given a table when exactly one table was found. With two
                     ' or more tables the field keeps "Unknown", because it cannot be tied to
                     ' either of them.
-                    If _vf.TableName.Equals("Unknown", StringComparison.OrdinalIgnoreCase) AndAlso _csv.Count = 1 Then
-                        _vf.TableName = _csv(0)
+                    If _vf.TableName.Equals("Unknown", StringComparison.OrdinalIgnoreCase) AndAlso _Tables.Count = 1 Then
+                        _vf.TableName = _Tables(0)
                     End If
                     _Fields.Add(_vf)
                 Next
