@@ -1,5 +1,5 @@
 ''' <summary>
-''' J2 to J4: databases, file groups and data files.
+''' Databases, file groups and data files.
 ''' </summary>
 Public Class DatabaseTests
 

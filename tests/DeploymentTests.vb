@@ -1,5 +1,5 @@
 ''' <summary>
-''' J15 and J16: scripts and deployment data.
+''' Scripts and deployment data.
 ''' </summary>
 Public Class DeploymentTests
 

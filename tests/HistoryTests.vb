@@ -1,5 +1,5 @@
 ''' <summary>
-''' J17 and J18: history and the profile search.
+''' History and the profile search.
 ''' </summary>
 Public Class HistoryTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' J7 and J8: indexes, index fields and relationships.
+''' Indexes, index fields and relationships.
 ''' </summary>
 Public Class IndexTests
 

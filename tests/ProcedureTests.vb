@@ -1,5 +1,5 @@
 ''' <summary>
-''' J9 and J10: procedures, with the generated ones, and functions.
+''' Procedures, with the generated ones, and functions.
 ''' </summary>
 Public Class ProcedureTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' J1: profiles.
+''' Profiles.
 ''' </summary>
 Public Class ProfileTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' J5 and J6: tables and fields.
+''' Tables and fields.
 ''' </summary>
 Public Class TableTests
 

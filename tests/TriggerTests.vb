@@ -1,5 +1,5 @@
 ''' <summary>
-''' J13 and J14: triggers and CLR assemblies.
+''' Triggers and CLR assemblies.
 ''' </summary>
 Public Class TriggerTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' J11 and J12: views, read from their SQL text, and view indexes.
+''' Views, read from their SQL text, and view indexes.
 ''' </summary>
 Public Class ViewTests
 
